@@ -51,22 +51,18 @@ Public Class PriceUpdateTests
         Syohn(2, 4901)
         Baihen(1, 4901, 5, 20300120, 150)
         Baihen(2, 4901, 5, 20300120, 160)
-        Start(, Sub(frm)
-                    frm.PobjCommDB = New mclsCommDB
-                    frm.PblnAutoRun = True
-                    frm.PintRunDate = 20300120
-                    frm.PintTenpo_S = 2
-                    frm.PintTenpo_E = 2
-                End Sub)
+        StartPreset(20300120, 0, 2, 2)
         Assert.Equal("100.00,160.00", Values("SYOHN", "UKINS"))
     End Sub
 
-    Private Shared Sub StartPreset(ByVal intDate As Integer, Optional ByVal intMode As Integer = 0)
+    'メニューからの起動：共通DB、自動実行、日付、店舗範囲を渡す
+    Private Shared Sub StartPreset(ByVal intDate As Integer, Optional ByVal intMode As Integer = 0, Optional ByVal intTenpo_S As Integer = 0, Optional ByVal intTenpo_E As Integer = 99999)
         Start(, Sub(frm)
+                    frm.PobjCommDB = New mclsCommDB
                     frm.PblnAutoRun = True
                     frm.PintRunDate = intDate
-                    frm.PintTenpo_S = 0
-                    frm.PintTenpo_E = 99999
+                    frm.PintTenpo_S = intTenpo_S
+                    frm.PintTenpo_E = intTenpo_E
                     gintAutoMode = intMode
                 End Sub)
     End Sub
