@@ -27,7 +27,7 @@ Namespace clsCommDB
         Public glngIni担当者 As Long
         Public mblnChk_Cancel As Boolean
 
-        Public WithEvents CntHP As New CntHeaderPanel
+        Public CntHP As New CntHeaderPanel
         Public WithEvents CntFP As New CntFunctionPanel
         '項目 1–27 の From / To
         Public mtxtFrom(27), mtxtTo(27) As NnsTextBox.NnsTextBox
