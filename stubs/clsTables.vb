@@ -43,9 +43,11 @@ Namespace clsCommDB
 
         Public Function fncその他名_get() As Boolean
             With mudtSNAME(0)
-                Dim obj = mcnn.FncCommand(mtrn, "SELECT VALUE1 FROM SNAME WHERE KAISYA = @p0 AND MAIN = @p1 AND SUB = @p2", .mintKAISYA, .mintMAIN, .mlngSUB).ExecuteScalar()
-                If obj Is Nothing Then Return False
-                .mdecVALUE1 = CDec(obj)
+                Using cmd = mcnn.FncCommand(mtrn, "SELECT VALUE1 FROM SNAME WHERE KAISYA = @p0 AND MAIN = @p1 AND SUB = @p2", .mintKAISYA, .mintMAIN, .mlngSUB)
+                    Dim obj = cmd.ExecuteScalar()
+                    If obj Is Nothing Then Return False
+                    .mdecVALUE1 = CDec(obj)
+                End Using
             End With
             Return True
         End Function
@@ -99,27 +101,13 @@ Namespace clsCommDB
         '有効フラグの立った列と更新情報を KAISYA, TENPO, CD で更新
         Public Function FncSyohn_UpDate配列() As Boolean
             Dim arr() As Array = {mdecUKINS, mdecUKIN, mdecDKINS, mdecDKIN, mintTAXNO_D, mintTAXNO, mintTAXNO2, mdecUKINS_K2, mdecUKIN_K2}
-            Try
-                For i = 0 To gintMax - 1
-                    Dim values As New List(Of Object) From {mintTNMTNO(i), mstrPGMID(i), mintHENDATE(i), mintKOSDATE(i), mintKOSTIME(i)}
-                    Dim strSet = "TNMTNO = @p0, PGMID = @p1, HENDATE = @p2, KOSDATE = @p3, KOSTIME = @p4"
-                    For c = 0 To mint項目No.Length - 1
-                        If mbln有効(mint項目No(c)) Then
-                            strSet &= ", " & mstr項目名(c) & " = @p" & values.Count
-                            values.Add(arr(c).GetValue(i))
-                        End If
-                    Next
-                    Dim n = values.Count
-                    values.AddRange({mintKAISYA(i), mintTENPO(i), mlngCD(i)})
-                    Using cmd = mcnn.FncCommand(mtrn, "UPDATE SYOHN SET " & strSet & " WHERE KAISYA = @p" & n & " AND TENPO = @p" & (n + 1) & " AND CD = @p" & (n + 2), values.ToArray())
-                        cmd.ExecuteNonQuery()
-                    End Using
-                Next
-                Return True
-            Catch ex As Exception
-                mobjcommDB.psbログ出力("SYOHN更新エラー," & ex.Message)
-                Return False
-            End Try
+            Dim lst有効 = Enumerable.Range(0, mint項目No.Length).Where(Function(c) mbln有効(mint項目No(c))).ToList()
+            Dim strSet = "TNMTNO = @p3, PGMID = @p4, HENDATE = @p5, KOSDATE = @p6, KOSTIME = @p7"
+            For k = 0 To lst有効.Count - 1
+                strSet &= ", " & mstr項目名(lst有効(k)) & " = @p" & (k + 8)
+            Next
+            Return Fnc全件実行("UPDATE SYOHN SET " & strSet & " WHERE KAISYA = @p0 AND TENPO = @p1 AND CD = @p2",
+                               Function(i) New Object() {mintTNMTNO(i), mstrPGMID(i), mintHENDATE(i), mintKOSDATE(i), mintKOSTIME(i)}.Concat(lst有効.Select(Function(c) arr(c).GetValue(i))))
         End Function
 
         Public Function FncSSyohn_Delete配列() As Boolean
@@ -130,17 +118,18 @@ Namespace clsCommDB
             Return Fnc全件実行("INSERT INTO SSYOHN SELECT * FROM SYOHN WHERE KAISYA = @p0 AND TENPO = @p1 AND CD = @p2")
         End Function
 
-        '配列の各キーで SQL を実行
-        Private Function Fnc全件実行(ByVal strSQL As String) As Boolean
+        '配列の各キー（@p0–@p2）と、あればその行の値（@p3 以降）で SQL を実行
+        Private Function Fnc全件実行(ByVal strSQL As String, Optional ByVal fnc値 As Func(Of Integer, IEnumerable(Of Object)) = Nothing) As Boolean
             Try
                 For i = 0 To gintMax - 1
-                    Using cmd = mcnn.FncCommand(mtrn, strSQL, mintKAISYA(i), mintTENPO(i), mlngCD(i))
+                    Dim values = New Object() {mintKAISYA(i), mintTENPO(i), mlngCD(i)}.Concat(If(fnc値 Is Nothing, {}, fnc値(i)))
+                    Using cmd = mcnn.FncCommand(mtrn, strSQL, values.ToArray())
                         cmd.ExecuteNonQuery()
                     End Using
                 Next
                 Return True
             Catch ex As Exception
-                mobjcommDB.psbログ出力("SSYOHN更新エラー," & ex.Message)
+                mobjcommDB.psbログ出力("商品マスタ更新エラー," & ex.Message)
                 Return False
             End Try
         End Function
