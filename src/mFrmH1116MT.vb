@@ -727,7 +727,7 @@ Public Class mFrmH1116MT
         If mXml画面定義.Xml年月日５ = Nothing Then
         Else
             strData = Split(mXml画面定義.Xml年月日５, ",")
-            Call sub各項目定義変換処理(strData, 23)
+            Call sub各項目定義変換処理(strData, 24)
         End If
 
         '項目定義読み込み（移動先店舗）
@@ -1116,59 +1116,65 @@ Public Class mFrmH1116MT
 
                     '処理件数取得
                     '件数終了
-                    For intI = 0 To Count - 1
-                        ' Each row of gdtbMain fills slot intI of every array. The column names
-                        ' read here are the ones the fetch must return.
-                        dtrow = gdtbMain.Rows(intI)
+                    ' A row that cannot be converted rolls the transaction back before the error goes on.
+                    Try
+                        For intI = 0 To Count - 1
+                            ' Each row of gdtbMain fills slot intI of every array. The column names
+                            ' read here are the ones the fetch must return.
+                            dtrow = gdtbMain.Rows(intI)
 
-                        .mintKAISYA(intI) = gintIni会社
-                        .mintTENPO(intI) = CInt(dtrow("TENPO"))
-                        .mlngCD(intI) = CLng(dtrow("JAN"))          'JCODE13
-                        .mintTNMTNO(intI) = gintIni端末
-                        .mstrPGMID(intI) = gstrPGMID
-                        ' Dates are stored as yyyyMMdd integers and the time as an HHmmss integer.
-                        .mintHENDATE(intI) = CInt(Format(Now, "yyyyMMdd"))
-                        .mintKOSDATE(intI) = CInt(Format(Now, "yyyyMMdd"))
-                        .mintKOSTIME(intI) = CInt(Format(Now, "HHmmss"))
+                            .mintKAISYA(intI) = gintIni会社
+                            .mintTENPO(intI) = CInt(dtrow("TENPO"))
+                            .mlngCD(intI) = CLng(dtrow("JAN"))          'JCODE13
+                            .mintTNMTNO(intI) = gintIni端末
+                            .mstrPGMID(intI) = gstrPGMID
+                            ' Dates are stored as yyyyMMdd integers and the time as an HHmmss integer.
+                            .mintHENDATE(intI) = CInt(Format(Now, "yyyyMMdd"))
+                            .mintKOSDATE(intI) = CInt(Format(Now, "yyyyMMdd"))
+                            .mintKOSTIME(intI) = CInt(Format(Now, "HHmmss"))
 
-                        ' The flags cover the whole array, not one row, so setting them inside the
-                        ' loop has the same effect as setting them once.
-                        .mbln有効(33) = True
-                        .mdecUKINS(intI) = CDec(dtrow("UKINS"))      '売単価（税込）
-                        .mbln有効(34) = True
-                        .mdecUKIN(intI) = CDec(dtrow("UKIN"))       '売単価(税抜）
+                            ' The flags cover the whole array, not one row, so setting them inside the
+                            ' loop has the same effect as setting them once.
+                            .mbln有効(33) = True
+                            .mdecUKINS(intI) = CDec(dtrow("UKINS"))      '売単価（税込）
+                            .mbln有効(34) = True
+                            .mdecUKIN(intI) = CDec(dtrow("UKIN"))       '売単価(税抜）
 
-                        ' Flag 35 is shared by all rows. It becomes True as soon as any row has a
-                        ' non-zero value, while a row with 0 keeps whatever the clear and ReDim
-                        ' left in its slot. DKIN and flag 36 below work the same way.
-                        If CDec(dtrow("DKINS")) = 0 Then
-                        Else
-                            .mbln有効(35) = True
-                            .mdecDKINS(intI) = CDec(dtrow("DKINS"))       '該当売変単価（税込）
-                        End If
+                            ' Flag 35 is shared by all rows. It becomes True as soon as any row has a
+                            ' non-zero value, while a row with 0 keeps whatever the clear and ReDim
+                            ' left in its slot. DKIN and flag 36 below work the same way.
+                            If CDec(dtrow("DKINS")) = 0 Then
+                            Else
+                                .mbln有効(35) = True
+                                .mdecDKINS(intI) = CDec(dtrow("DKINS"))       '該当売変単価（税込）
+                            End If
 
-                        If CDec(dtrow("DKIN")) = 0 Then
-                        Else
-                            .mbln有効(36) = True
-                            .mdecDKIN(intI) = CDec(dtrow("DKIN"))       '該当売変単価（税抜）
-                        End If
+                            If CDec(dtrow("DKIN")) = 0 Then
+                            Else
+                                .mbln有効(36) = True
+                                .mdecDKIN(intI) = CDec(dtrow("DKIN"))       '該当売変単価（税抜）
+                            End If
 
-                        .mbln有効(139) = True
-                        .mintTAXNO(intI) = CInt(dtrow("TAXNO"))       '税種別
-                        .mbln有効(140) = True
-                        .mintTAXNO2(intI) = CInt(dtrow("TAXNO2"))       '参考税種別
-                        .mbln有効(138) = True
-                        .mintTAXNO_D(intI) = CInt(dtrow("TAXNO_D"))       '参考税種別
+                            .mbln有効(139) = True
+                            .mintTAXNO(intI) = CInt(dtrow("TAXNO"))       '税種別
+                            .mbln有効(140) = True
+                            .mintTAXNO2(intI) = CInt(dtrow("TAXNO2"))       '参考税種別
+                            .mbln有効(138) = True
+                            .mintTAXNO_D(intI) = CInt(dtrow("TAXNO_D"))       '参考税種別
 
-                        .mbln有効(141) = True
-                        ' CInt rounds to a whole number, with halves going to the even neighbour,
-                        ' before the value is stored in the decimal field. So 98.5 becomes 98 and
-                        ' 99.5 becomes 100; the same applies to UKIN_K2.
-                        .mdecUKINS_K2(intI) = CInt(dtrow("UKINS_K2"))       '基本売単価（税込）
-                        .mbln有効(142) = True
-                        .mdecUKIN_K2(intI) = CInt(dtrow("UKIN_K2"))       '基本売単価（税抜）
+                            .mbln有効(141) = True
+                            ' CInt rounds to a whole number, with halves going to the even neighbour,
+                            ' before the value is stored in the decimal field. So 98.5 becomes 98 and
+                            ' 99.5 becomes 100; the same applies to UKIN_K2.
+                            .mdecUKINS_K2(intI) = CInt(dtrow("UKINS_K2"))       '基本売単価（税込）
+                            .mbln有効(142) = True
+                            .mdecUKIN_K2(intI) = CInt(dtrow("UKIN_K2"))       '基本売単価（税抜）
 
-                    Next
+                        Next
+                    Catch
+                        mtrnOracle.Rollback()
+                        Throw
+                    End Try
 
                     ' The three steps run in order, and a later step runs only if the earlier one
                     ' returned True. Any False leaves Flag False.
@@ -1184,12 +1190,14 @@ Public Class mFrmH1116MT
 
                 End With
 
-                ' When Flag is False there is no commit and no success log line.
+                ' When Flag is False the transaction is rolled back, with no success log line.
                 If Flag = True Then
                     mtrnOracle.Commit()
                     ' The operator comes from header slot 8, parsed with CLng. The update count is
                     ' the number of fetched rows.
                     gobjCommDB.psbログ出力(gstrPGMID & ",予約売価変更処理(複税） " & ",対象店舗 : " & Format(mintTenpo_S, "0") & "-" & Format(mintTenpo_E, "0") & ",対象日付 : " & Format(mintGetDate, "0000/00/00") & ",対象コード : " & Format(mintCd_S, "0") & "-" & Format(mintCd_E, "0") & ",担当者 : " & Format(CLng(gFrmプリント範囲.CntHP.mcntHP_NAME(8)), "0") & ",更新件数 : " & Format(Count, "0"))
+                Else
+                    mtrnOracle.Rollback()
                 End If
 
             End If

@@ -32,6 +32,28 @@ Public Class PriceUpdateTests
         Assert.Contains(",対象店舗 : 1-2,対象日付 : 2030/01/15,対象コード : 1-999,担当者 : 1,更新件数 : 2", LogSince(lngPos))
     End Sub
 
+    'データベースが書き込みを拒んだ F12 は取り消され、次の F12 が適用する
+    <Fact>
+    Public Sub F12AfterRefusedWriteRollsBackAndRunsAgain()
+        ResetTables()
+        Syohn(1, 4901)
+        Baihen(1, 4901, 5, 20300115, 150)
+        Start(Sub()
+                  gFrmプリント範囲.txt店舗From.Text = "1"
+                  gFrmプリント範囲.txt日付From.Text = "2030/01/15"
+                  Sql("REVOKE INSERT ON SSYOHN FROM h1116mt")
+                  Try
+                      Key(Keys.F12)
+                  Finally
+                      Sql("GRANT INSERT ON SSYOHN TO h1116mt")
+                  End Try
+                  Assert.Equal("100.00", Values("SYOHN", "UKINS"))
+                  Key(Keys.F12)
+              End Sub)
+        Assert.Equal("150.00", Values("SYOHN", "UKINS"))
+        Assert.Equal("150.00", Values("SSYOHN", "UKINS"))
+    End Sub
+
     <Fact>
     Public Sub CommandLineRunAppliesTomorrowAndExits()
         ResetTables()
