@@ -256,8 +256,6 @@ Public Class mFrmH1116MT
             ' A stored 0 is replaced by 100; any other value stays as it is.
             If gintSIDENGYO = 0 Then
                 gintSIDENGYO = 100
-            Else
-                gintSIDENGYO = gintSIDENGYO
             End If
         End With
 
@@ -308,7 +306,7 @@ Public Class mFrmH1116MT
 
             ' gudt項目Data(0) is the title row parsed in Load, so its Memo1 text, right-trimmed,
             ' becomes the header title.
-            gHeaderTitle = CStr(gudt項目Data(0).mstrMemo1).TrimEnd
+            gHeaderTitle = gudt項目Data(0).mstrMemo1.TrimEnd
 
             .Text = " "
 
@@ -1430,16 +1428,16 @@ Public Class mFrmH1116MT
 
         intDate = CInt(Replace(gFrmプリント範囲.txt年月From.Text, "/", ""))         'YYYYmm
 
-        dtDate = CDate(Format(CLng(intDate * 100 + 1), "0000/00/00"))
+        dtDate = CDate(Format(intDate * 100 + 1, "0000/00/00"))
         intLastDD = DateTime.DaysInMonth(dtDate.Year, dtDate.Month)
 
         With gFrmプリント範囲
             ' Codes other than 99 are not checked against the month length. A day past the end
             ' produces text that is not a real date.
             If intDD = 99 Then
-                .txt日付To.Text = Format(CLng(intDate * 100 + intLastDD), "0000/00/00")
+                .txt日付To.Text = Format(intDate * 100 + intLastDD, "0000/00/00")
             Else
-                .txt日付To.Text = Format(CLng(intDate * 100 + intDD), "0000/00/00")
+                .txt日付To.Text = Format(intDate * 100 + intDD, "0000/00/00")
             End If
         End With
 
@@ -1450,8 +1448,6 @@ Public Class mFrmH1116MT
     ''' afterwards both cancel flags are reset for the next key.
     ''' </summary>
     Public Sub gFrmプリント範囲_Out(ByVal e As Integer)
-        Dim intI As Integer = 0
-
         mblnFrmChg_Cancel = True
 
         With gFrmプリント範囲
