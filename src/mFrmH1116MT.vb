@@ -481,7 +481,7 @@ Public Class mFrmH1116MT
     '****************************************************************
     Private Sub subXml_画面定義_Read()
         ' Declared here so both the Try and the Catch can close the reader.
-        Dim sw As StreamReader
+        Dim sr As StreamReader
         Dim ex As Exception
 
         ' The relative XML path is joined to the application folder.
@@ -491,12 +491,12 @@ Public Class mFrmH1116MT
         ' form. If the file is missing, the defaults are written to disk and then parsed, so the
         ' next start reads them from the file.
         If File.Exists(mstrXml画面定義_File) Then
-            sw = New StreamReader(mstrXml画面定義_File, Shift_JIS)
+            sr = New StreamReader(mstrXml画面定義_File, Shift_JIS)
             Try
                 ' The reader is closed before the rows are parsed, so a parse error inside
                 ' subXml_to_項目Data still reaches the Catch with the reader already closed.
-                mXml画面定義 = CType(serializer.Deserialize(sw), XmlData)
-                sw.Close()
+                mXml画面定義 = CType(serializer.Deserialize(sr), XmlData)
+                sr.Close()
                 Call subXml_to_項目Data()
             Catch ex
                 With gobjCommDB
@@ -504,7 +504,7 @@ Public Class mFrmH1116MT
                         MsgBox(.mstrMsg_1)
                     End If
                 End With
-                sw.Close()
+                sr.Close()
                 ' The form is closed after the message, from inside Load.
                 Me.Close()
 
